@@ -15,7 +15,7 @@ Public Class Form1
 
 
     ' Register to SerialMagic Direct Data
-    Private Declare Auto Function FindWindow Lib "User32" (ByVal className As String, ByVal WindowsName As String) As IntPtr
+    Private Declare Auto Function FindWindow Lib "User32" (<MarshalAs(UnmanagedType.LPTStr)> ByVal className As String, ByVal WindowsName As String) As IntPtr
 
     ' Send message to SerialMagic's window
     Private Declare Auto Function SendMessage Lib "User32" (ByVal hwnd As IntPtr, _
