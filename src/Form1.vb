@@ -359,7 +359,7 @@ Public Class Form1
             ' Initialize and allocate data to send.
             Dim cds As New COPYDATASTRUCT
             cds.dwData = 0
-            cds.cbData = dataTextBox.Text.Length
+            cds.cbData = bytes.Length
             cds.lpData = pData
 
             ' Copy structure to global memory block.
