@@ -289,11 +289,11 @@ Public Class Form1
             Return
         End If
 
-        Dim hSerialMagic As IntPtr = 1
+        Dim hSerialMagic As IntPtr = IntPtr.Zero
         hSerialMagic = FindWindow(Nothing, "SerialMagic Professional - Direct Data Mode")
 
         ' Check serial magic window.
-        If (hSerialMagic = 0) Then
+        If (hSerialMagic = IntPtr.Zero) Then
             logListBox.SelectedIndex = logListBox.Items.Add("SerialMagic wasn't found:")
             Return
         End If
@@ -335,7 +335,7 @@ Public Class Form1
 
             ' Initialize and allocate data to send.
             Dim cds As New COPYDATASTRUCT
-            cds.dwData = 0
+            cds.dwData = IntPtr.Zero
             cds.cbData = strBytes.Length
             cds.lpData = pData
 
@@ -358,7 +358,7 @@ Public Class Form1
 
             ' Initialize and allocate data to send.
             Dim cds As New COPYDATASTRUCT
-            cds.dwData = 0
+            cds.dwData = IntPtr.Zero
             cds.cbData = bytes.Length
             cds.lpData = pData
 
