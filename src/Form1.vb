@@ -171,7 +171,6 @@ Public Class Form1
             strMsg = "Have incoming data:" + cds.cbData.ToString
             logListBox.Items.Add(strMsg)
 
-            ReDim bytes(0)
             ' The array has cbData + 1 elements, but only the first cbData bytes are filled and
             ' decoded.
             ReDim bytes(cds.cbData)
@@ -306,22 +305,17 @@ Public Class Form1
         If (HexCheckBox.Checked) Then
 
             ' HEX data format.
-            Dim strInput As String
-            strInput = dataTextBox.Text
 
             ' Get byte data from input.
-            Dim strBytes() As String = strInput.Split(" ")
+            Dim strBytes() As String = dataTextBox.Text.Split(" ")
             ' For "0A FF 1" this gives three tokens, sent as bytes 0A, FF, 01 with cbData 3.
             Dim bytes(strBytes.Length) As Byte
 
-            Dim i As Integer = 0
-            For i = 0 To strBytes.Length - 1
-                Dim strOne As String = ""
-                strOne = strBytes(i)
+            For i As Integer = 0 To strBytes.Length - 1
                 Try
                     ' A token that is not hex or is above FF, such as "100", throws and stops the
                     ' send.
-                    bytes(i) = Convert.ToByte(strOne, 16)
+                    bytes(i) = Convert.ToByte(strBytes(i), 16)
                 Catch
                     ' Display message.
                     logListBox.Items.Add("Invalid input format")
