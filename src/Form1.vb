@@ -27,7 +27,7 @@ Public Class Form1
     Private Declare Auto Function SendMessage Lib "User32" (ByVal hwnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As Integer
 
     ' Memory functions
-    Private Declare Auto Function LocalAlloc Lib "Kernel32" (ByVal flag As Integer, ByVal val As Integer) As IntPtr
+    Private Declare Auto Function LocalAlloc Lib "Kernel32" (ByVal flags As Integer, ByVal size As Integer) As IntPtr
     Private Declare Auto Function LocalFree Lib "Kernel32" (ByVal p As IntPtr) As UIntPtr
 
     ''' <summary>
